@@ -680,7 +680,7 @@ Public Class LogIn
         Dim conn As New MySqlConnection
 
         Try
-            ConnectStr = "server=192.168.84.8;user id=root;password=YOUR_PASSWORD;"
+            ConnectStr = ConfigurationSettings.AppSettings("dbproductionconnectionstring")
         Catch ex As Exception
         End Try
         Try
