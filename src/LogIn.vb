@@ -470,7 +470,7 @@ Public Class LogIn
             Dim data As String = "aaaaaaaaaaaaaaaaaaaaaaaaa"
             Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
             Dim timeOut As Integer = 120
-            Dim reply As System.Net.NetworkInformation.PingReply = ping.Send("192.168.84.8", timeOut, buffer, pingOptions)
+            Dim reply As System.Net.NetworkInformation.PingReply = ping.Send(ConfigurationSettings.AppSettings("Server1_IPAddress"), timeOut, buffer, pingOptions)
             If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 Return True
             Else
@@ -491,7 +491,7 @@ Public Class LogIn
             Dim data As String = "aaaaaaaaaaaaaaaaaaaaaaaaa"
             Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
             Dim timeOut As Integer = 120
-            Dim reply As System.Net.NetworkInformation.PingReply = ping.Send("192.168.32.254", timeOut, buffer, pingOptions)
+            Dim reply As System.Net.NetworkInformation.PingReply = ping.Send(ConfigurationSettings.AppSettings("Server2_IPAddress"), timeOut, buffer, pingOptions)
             If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 Return True
             Else

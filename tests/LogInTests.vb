@@ -4,6 +4,7 @@ Public Class LogInTests
     <Fact>
     Public Sub Load_ShowsTheWelcomeRecordsThePathsAndFillsTheLastUser()
         Registry.LocalMachine.CreateSubKey("Software\Catalyst").SetValue("Catalyst_User_Login_ID", "lastuser")
+        MakeMachine("Catalyst")
         Using Form As LogIn = ShownLogIn()
             Assert.Equal("Welcome to Catalyst 4.3.0.0", Form.Controls("lblLoadEvents").Text)
             Dim Key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Catalyst")
@@ -33,6 +34,7 @@ Public Class LogInTests
 
     <Fact>
     Public Sub Login_WithTheRightPair_ListsTheProjectsAndTurnsIntoStart()
+        MakeMachine("Catalyst")
         Using Form As LogIn = ShownLogIn()
             Assert.Empty(LogInWith(Form, UserId, UserPassword))
             Assert.Equal(New Object() {"Alpha", "Beta"}, CType(Form.Controls("cmbProjects"), ComboBox).Items.Cast(Of Object).ToArray)
@@ -43,6 +45,7 @@ Public Class LogInTests
 
     <Fact>
     Public Sub Login_WithAWrongPair_ClearsBothBoxesAndKeepsLogin()
+        MakeMachine("Catalyst")
         Using Form As LogIn = ShownLogIn()
             Dim Shown As List(Of String) = LogInWith(Form, UserId, "wrong")
             Assert.StartsWith("Invalid User ID / Password Combination Entered.", Assert.Single(Shown))
@@ -54,6 +57,7 @@ Public Class LogInTests
 
     <Fact>
     Public Sub Login_WithABlankPassword_AsksForItAndKeepsLogin()
+        MakeMachine("Catalyst")
         Using Form As LogIn = ShownLogIn()
             Assert.Equal("Please enter Password", Assert.Single(LogInWith(Form, UserId, "   ")))
             Assert.Equal("&Login", Form.Controls("btnLogin").Text)
@@ -62,6 +66,7 @@ Public Class LogInTests
 
     <Fact>
     Public Sub TypingAPassword_EnablesLoginAsTheEnterButton_AndClearingItDisablesLogin()
+        MakeMachine("Catalyst")
         Using Form As LogIn = ShownLogIn()
             Dim Login As Control = Form.Controls("btnLogin")
             Form.Controls("txtPassword").Text = "x"

@@ -57,9 +57,8 @@ Friend Module Machine
         Return Shown
     End Function
 
-    ' A LogIn form shown on a machine with C:\Catalyst and the server's rows, as a user starts it.
+    ' A LogIn form shown with the server's rows, as a user starts it.
     Public Function ShownLogIn() As LogIn
-        MakeMachine("Catalyst")
         AddServerRows()
         Dim Form As New LogIn
         Assert.Empty(Answered(AddressOf Form.Show))
