@@ -1,10 +1,13 @@
 Imports Mono.Data.Sqlite
 
 Public Class FileTests
-    Private Shared Function NewFolder() As String
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "catalyst-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(Folder)
-        Return Folder
+    ' A new folder holding a.txt with Text in it and Sub/b.txt.
+    Private Shared Function NewTree(ByVal Text As String) As String
+        Dim Source As String = NewFolder()
+        Directory.CreateDirectory(Path.Combine(Source, "Sub"))
+        File.WriteAllText(Path.Combine(Source, "a.txt"), Text)
+        File.WriteAllText(Path.Combine(Source, "Sub", "b.txt"), "b")
+        Return Source
     End Function
 
     <Fact>
@@ -26,10 +29,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub CopyFolder_CopiesTheWholeTree()
-        Dim Source As String = NewFolder()
-        Directory.CreateDirectory(Path.Combine(Source, "Sub"))
-        File.WriteAllText(Path.Combine(Source, "a.txt"), "a")
-        File.WriteAllText(Path.Combine(Source, "Sub", "b.txt"), "b")
+        Dim Source As String = NewTree("a")
         Dim Destination As String = Path.Combine(NewFolder(), "Copy")
         Using Form As New LogIn
             Form.CopyFolder(Destination, Source)
@@ -40,10 +40,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub CopyDirectory_WithoutOverwrite_KeepsAFileAlreadyThere()
-        Dim Source As String = NewFolder()
-        Directory.CreateDirectory(Path.Combine(Source, "Sub"))
-        File.WriteAllText(Path.Combine(Source, "a.txt"), "new")
-        File.WriteAllText(Path.Combine(Source, "Sub", "b.txt"), "b")
+        Dim Source As String = NewTree("new")
         Dim Destination As String = NewFolder()
         File.WriteAllText(Path.Combine(Destination, "a.txt"), "old")
         Using Form As New LogIn

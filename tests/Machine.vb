@@ -7,18 +7,22 @@ Friend Module Machine
     Public Const UserId As String = "testuser"
     Public Const UserPassword As String = "secret"
 
+    Public Function NewFolder() As String
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "catalyst-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        Return Folder
+    End Function
+
     ' A new working folder holding, for each name, a folder C:/Name and a link named C:\Name to it.
-    Public Function MakeMachine(ByVal ParamArray Folders() As String) As String
-        Dim Root As String = Path.Combine(Path.GetTempPath(), "catalyst-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(Root)
+    Public Sub MakeMachine(ByVal ParamArray Folders() As String)
+        Dim Root As String = NewFolder()
         For Each Name As String In Folders
             Directory.CreateDirectory(Path.Combine(Root, "C:", Name))
             Dim Link As New Mono.Unix.UnixSymbolicLinkInfo(Path.Combine(Root, "C:\" & Name))
             Link.CreateSymbolicLinkTo("C:/" & Name)
         Next
         Environment.CurrentDirectory = Root
-        Return Root
-    End Function
+    End Sub
 
     ' The service account and the test user, with two projects, on the MariaDB server.
     Public Sub AddServerRows()
