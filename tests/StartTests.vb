@@ -42,18 +42,11 @@ Public Class StartTests
         Return Output.Trim
     End Function
 
-    ' The shown X windows named Name; those of forms this process has closed may still be among them.
-    Private Shared Function Windows(ByVal Name As String) As String()
-        Return XDoTool("search --onlyvisible --name '^" & Name & "$'").Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
-    End Function
-
-    Private Shared Function NewWindow(ByVal Name As String, ByVal Before() As String) As String
-        For Tries As Integer = 1 To 300
-            Dim Window As String = Windows(Name).Except(Before).FirstOrDefault
-            If Window IsNot Nothing Then Return Window
-            Threading.Thread.Sleep(100)
-        Next
-        Throw New TimeoutException("No new window named " & Name)
+    ' The shown X window named Name, waited for. The X requests of this process go out first, so
+    ' that no window of a form it has closed is left to be found.
+    Private Shared Function ShownWindow(ByVal Name As String) As String
+        Application.DoEvents()
+        Return Assert.Single(XDoTool("search --sync --onlyvisible --name '^" & Name & "$'").Split(ChrW(10)))
     End Function
 
     Private Shared Function StartedAfterLogin(ByVal Project As String) As List(Of String)
@@ -109,16 +102,15 @@ Public Class StartTests
     Public Sub CommandLine_WithFewerThanFiveWords_SaysSoAndStartsNothing()
         MakeStartMachine()
         AddServerRows()
-        Dim Before() As String = Windows("Catalyst Word Automation Tool")
         Dim Program As Diagnostics.Process = StartProgram("PE<eql>Alpha")
         Try
-            XDoTool("key --window " & NewWindow("Catalyst Word Automation Tool", Before) & " Return")
-            NewWindow("LogIn", Before)
+            XDoTool("key --window " & ShownWindow("Catalyst Word Automation Tool") & " Return")
+            ShownWindow("LogIn")
             Assert.False(Program.HasExited)
             Assert.False(File.Exists(Path.Combine(ProgramFolder, "CmdLineArg.ini")))
             Assert.Empty(Diagnostics.Process.GetProcessesByName("Winword"))
         Finally
-            Program.Kill()
+            If Not Program.HasExited Then Program.Kill()
         End Try
     End Sub
 
@@ -127,10 +119,14 @@ Public Class StartTests
         MakeStartMachine()
         AddServerRows()
         Dim Word As Diagnostics.Process = Diagnostics.Process.Start("Winword.exe")
-        Dim Before() As String = Windows("LogIn")
         Dim Program As Diagnostics.Process = StartProgram("")
-        XDoTool("key --window " & NewWindow("LogIn", Before) & " Escape")
-        Assert.True(Program.WaitForExit(30000))
-        Assert.True(Word.WaitForExit(5000))
+        Try
+            XDoTool("key --window " & ShownWindow("LogIn") & " Escape")
+            Assert.True(Program.WaitForExit(30000))
+            Assert.True(Word.WaitForExit(5000))
+        Finally
+            If Not Program.HasExited Then Program.Kill()
+            If Not Word.HasExited Then Word.Kill()
+        End Try
     End Sub
 End Class
