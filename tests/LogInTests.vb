@@ -26,12 +26,6 @@ Public Class LogInTests
         End Using
     End Sub
 
-    Private Shared Function LogInWith(ByVal Form As LogIn, ByVal User As String, ByVal Password As String) As List(Of String)
-        Form.Controls("txtUserID").Text = User
-        Form.Controls("txtPassword").Text = Password
-        Return Answered(AddressOf CType(Form.Controls("btnLogin"), Button).PerformClick)
-    End Function
-
     <Fact>
     Public Sub Login_WithTheRightPair_ListsTheProjectsAndTurnsIntoStart()
         MakeMachine("Catalyst")

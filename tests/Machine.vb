@@ -61,6 +61,14 @@ Friend Module Machine
         Return Shown
     End Function
 
+    ' Types User and Password into the login screen and presses its button; returns the message
+    ' boxes shown.
+    Public Function LogInWith(ByVal Form As LogIn, ByVal User As String, ByVal Password As String) As List(Of String)
+        Form.Controls("txtUserID").Text = User
+        Form.Controls("txtPassword").Text = Password
+        Return Answered(AddressOf CType(Form.Controls("btnLogin"), Button).PerformClick)
+    End Function
+
     ' A LogIn form shown with the server's rows, as a user starts it.
     Public Function ShownLogIn() As LogIn
         AddServerRows()

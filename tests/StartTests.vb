@@ -51,12 +51,9 @@ Public Class StartTests
 
     Private Shared Function StartedAfterLogin(ByVal Project As String) As List(Of String)
         Using Form As LogIn = ShownLogIn()
-            Form.Controls("txtUserID").Text = UserId
-            Form.Controls("txtPassword").Text = UserPassword
-            Dim Login As Button = CType(Form.Controls("btnLogin"), Button)
-            Login.PerformClick()
+            Assert.Empty(LogInWith(Form, UserId, UserPassword))
             CType(Form.Controls("cmbProjects"), ComboBox).SelectedItem = Project
-            Dim Shown As List(Of String) = Answered(AddressOf Login.PerformClick)
+            Dim Shown As List(Of String) = Answered(AddressOf CType(Form.Controls("btnLogin"), Button).PerformClick)
             Assert.True(Form.IsDisposed)
             Return Shown
         End Using
