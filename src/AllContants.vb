@@ -67,6 +67,13 @@ Module AllContants
         Dim ret As Integer
         Dim shortPath As String = New String(Chr(0), bufflen)
         ret = GetShortPathName(longPath, shortPath, bufflen)
+        ' A short form longer than the buffer is not written; the API then returns the size it
+        ' needs, so ask again with that much room.
+        If ret > bufflen Then
+            bufflen = ret
+            shortPath = New String(Chr(0), bufflen)
+            ret = GetShortPathName(longPath, shortPath, bufflen)
+        End If
         ' The API returns the number of characters written, or 0 on failure, so a failed lookup
         ' yields an empty string.
         Return Microsoft.VisualBasic.Left(shortPath, ret)

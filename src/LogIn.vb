@@ -47,6 +47,9 @@ Public Class LogIn
     ' Function to release the user.
     Private Declare Function RevertToSelf Lib "advapi32.dll" () As Boolean
 
+    ' Function to release the token that LogonUser hands out.
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
+
     Private Sub LogIn_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Escape Then
             KillWordProc()
@@ -139,6 +142,7 @@ Public Class LogIn
 
                 If (logonSuccessfull = True) Then
                     Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    CloseHandle(TokenHandle)
 
                     If (LogonSucess = True) Then
 
@@ -175,6 +179,7 @@ Public Class LogIn
 
                             RegKey = Registry.LocalMachine.CreateSubKey("Software\Catalyst")
                             PrevUserLoginID = RegKey.GetValue("Catalyst_User_Login_ID")
+                            RegKey.Close()
                             If Not PrevUserLoginID Is Nothing Then
                                 txtUserID.Text = PrevUserLoginID
                                 txtPassword.Focus()
@@ -292,12 +297,13 @@ Public Class LogIn
 
                 If logonSuccessfull = True Then
                     Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    CloseHandle(TokenHandle)
                     If LogonSucess = True Then
 
                         Try
 
                             RegKey = Registry.LocalMachine.CreateSubKey("Software\Catalyst")
-                            RegKey.SetValue("Catalyst_User_Login_ID", UserID)
+                            RegKey.SetValue("Catalyst_User_Login_ID", txtUserID.Text)
                             RegKey.Close()
 
 
@@ -309,7 +315,7 @@ Public Class LogIn
 
                             Dim strLoad As String = Nothing
 
-                            strLoad = MyRegKey.GetValue("LoadBehavior").ToString.Trim()
+                            strLoad = MyRegKey.GetValue("LoadBehavior", "").ToString.Trim()
                             If (strLoad <> "3") Then
                                 MyRegKey.SetValue("LoadBehavior", "3")
                             End If
@@ -317,9 +323,9 @@ Public Class LogIn
 
                             Dim strMan As String = Nothing
 
-                            strMan = MyRegKey.GetValue("Manifest").ToString.Trim()
+                            strMan = MyRegKey.GetValue("Manifest", "").ToString.Trim()
 
-                            If Not strMan.Contains("vsto|vstolocal") Then
+                            If strMan <> "" And Not strMan.Contains("vsto|vstolocal") Then
                                 Dim strTmp As String = strMan.Substring(0, InStr(strMan, "."))
                                 strTmp = strTmp + "vsto|vstolocal"
                                 MyRegKey.SetValue("Manifest", strTmp)
@@ -368,6 +374,7 @@ Public Class LogIn
 
 
                                 End While
+                                tr.Close()
 
                                 If Not IsNothing(arrReadbackSource) Then
 
@@ -602,6 +609,7 @@ Public Class LogIn
 
                 If logonSuccessfull = True Then
                     Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    CloseHandle(TokenHandle)
                     If LogonSucess = True Then
 
                         Try
@@ -972,9 +980,9 @@ Public Class LogIn
 
         connStr = ConfigurationSettings.AppSettings("dbcatalystconnectionstring")
 
+        Dim MyConnection As MySqlConnection = Nothing
         Try
 
-            Dim MyConnection As MySqlConnection = Nothing
             Dim conn As MySqlConnection
             MyConnection = New MySqlConnection(connStr)
 
@@ -1014,6 +1022,8 @@ Public Class LogIn
             MyConnection.Dispose()
             MyConnection.Close()
         Catch ex As Exception
+            If Not MyConnection Is Nothing Then MyConnection.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Catalyst Word Automation Tool")
             Return False
 
         End Try

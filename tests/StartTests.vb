@@ -64,7 +64,7 @@ Public Class StartTests
         MakeStartMachine()
         Assert.Empty(StartedAfterLogin("Alpha"))
         Assert.Equal("Alpha", File.ReadAllText("C:/Catalyst/Alpha/Alpha.txt"))
-        Assert.Equal(Security.Principal.WindowsIdentity.GetCurrent().Name.Replace("EXAMPLE-DOMAIN\", ""), Registry.LocalMachine.OpenSubKey("Software\Catalyst").GetValue("Catalyst_User_Login_ID"))
+        Assert.Equal(UserId, Registry.LocalMachine.OpenSubKey("Software\Catalyst").GetValue("Catalyst_User_Login_ID"))
         Dim Addin As RegistryKey = Registry.CurrentUser.OpenSubKey(AddinKey)
         Assert.Equal(3, Addin.GetValue("LoadBehavior"))
         Assert.Equal("file:///C:/Catalyst2007/Catalyst2007Addin.vsto|vstolocal", Addin.GetValue("Manifest"))
