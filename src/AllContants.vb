@@ -85,12 +85,12 @@ Module AllContants
             Dim myProcessArray As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcesses()
             Dim intProcess As Integer = Nothing
             Dim SearchProcess As String = Nothing
-            SearchProcess = "WINWORD".ToLower.ToString.Trim
+            SearchProcess = "winword"
 
             For intProcess = 0 To UBound(myProcessArray)
                 ' Process names carry no ".exe", so "winword" matches Word; only the first match
                 ' is killed.
-                If myProcessArray(intProcess).ProcessName.ToLower.ToString.Trim = SearchProcess Then
+                If myProcessArray(intProcess).ProcessName.ToLower.Trim = SearchProcess Then
                     myProcessArray(intProcess).Kill()
                     Exit For
                 End If

@@ -366,8 +366,8 @@ Public Class LogIn
                                     ReDim Preserve arrReadbackTarget(lineCount)
 
                                     If Split(line, "<eql>").Length > 1 Then
-                                        arrReadbackSource(lineCount) = Split(line, "<eql>")(0).ToString
-                                        arrReadbackTarget(lineCount) = Split(line, "<eql>")(1).ToString
+                                        arrReadbackSource(lineCount) = Split(line, "<eql>")(0)
+                                        arrReadbackTarget(lineCount) = Split(line, "<eql>")(1)
                                         lineCount = lineCount + 1
                                     End If
                                     line = tr.ReadLine()
@@ -969,7 +969,7 @@ Public Class LogIn
         ProjectsAssignedToUser = Nothing
         ProjectsAssigned = Nothing
 
-        Dim iconcnt As Integer = CInt("0")
+        Dim iconcnt As Integer = 0
 
 
         Dim connStr As String = ""
