@@ -61,14 +61,8 @@ Public Class LogIn
             'Check Whether Catalyst Is Already Running
             Dim processes() As Process = System.Diagnostics.Process.GetProcesses
             Dim Uindex As Integer = 0
-            Dim Uindex1 As Integer = 0
-            Dim ApplicationProcess As String = "Winword.exe".ToLower
-            Dim ProcessLoop As String = Nothing
-            Dim ApplicationStr As String = "WINWORD".ToLower
-            Dim PaceMakerStr As String = Nothing
 
             For Uindex = 0 To UBound(processes)
-                ProcessLoop = processes(Uindex).ProcessName.ToLower.ToString
                 If processes(Uindex).ProcessName.ToLower = "winword" Then
                     If processes(Uindex).MainWindowTitle.Contains("Microsoft Word") Then
                         MsgBox("Catalyst Version 4.0 is already Running", MsgBoxStyle.Exclamation, "Catalyst Word Automation Tool")
@@ -109,9 +103,7 @@ Public Class LogIn
 
                 AllContants.PhpFolderPath = AllContants.ApplicationExePath & "Support\"
 
-                Dim ShortPath As String = Nothing
-                ShortPath = AllContants.GetShortPath(AllContants.PhpFolderPath)
-                AllContants.PhpFolderPath = ShortPath
+                AllContants.PhpFolderPath = AllContants.GetShortPath(AllContants.PhpFolderPath)
 
                 Dim AppPathFolderName As String = Nothing
                 AppPathFolderName = "Application"
@@ -685,7 +677,6 @@ Public Class LogIn
     Private Function GetServerDetails()
         Dim ConnectStr As String = ""
         Dim connDatabase As New MySqlConnection
-        Dim conn As New MySqlConnection
 
         Try
             ConnectStr = ConfigurationSettings.AppSettings("dbproductionconnectionstring")
@@ -949,15 +940,13 @@ Public Class LogIn
         If rs.EOF Then
             rs.Close()
             CeCatalystObject.CloseDatabase()
-            Dim bStatus As Boolean = False
-            MsgBox("ValidateUserInfoFromDatabase :" & bStatus)
-            Return bStatus
+            MsgBox("ValidateUserInfoFromDatabase :False")
+            Return False
         Else
             rs.Close()
             CeCatalystObject.CloseDatabase()
-            Dim bResult As Boolean = True
-            MsgBox("ValidateUserInfoFromDatabase :" & bResult)
-            Return bResult
+            MsgBox("ValidateUserInfoFromDatabase :True")
+            Return True
         End If
     End Function
 
@@ -968,8 +957,6 @@ Public Class LogIn
         CatalystSetupType = Nothing
         ProjectsAssignedToUser = Nothing
         ProjectsAssigned = Nothing
-
-        Dim iconcnt As Integer = 0
 
 
         Dim connStr As String = ""
@@ -983,12 +970,9 @@ Public Class LogIn
         Dim MyConnection As MySqlConnection = Nothing
         Try
 
-            Dim conn As MySqlConnection
             MyConnection = New MySqlConnection(connStr)
 
             MyConnection.Open()
-
-            conn = New MySqlConnection()
 
 
             Dim SqlStr As String

@@ -12,13 +12,11 @@ Public Class clsMain
         Dim myMDBFile As String = Nothing
         myMDBFile = myMDBPath & "Catalyst.mdb"
 
-        Dim MdbPath As String = myMDBFile
-
         ' Each call replaces the shared connection in AllContants.
         cnConnection = New ADODB.ConnectionClass
 
         Try
-            cnConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0; Data source ='" & MdbPath & "'; Jet OLEDB:database password=DB_PASSWORD_PLACEHOLDER")
+            cnConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0; Data source ='" & myMDBFile & "'; Jet OLEDB:database password=DB_PASSWORD_PLACEHOLDER")
         Catch ex As Exception
             ' Open failures are shown to the user, not rethrown, and the new connection stays
             ' closed.
