@@ -133,10 +133,10 @@ Public Class LogIn
                 Dim logonSuccessfull As Boolean = LogonUser(CrestUserName, CrestDomain, CrestPassword, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, TokenHandle)
 
                 If (logonSuccessfull = True) Then
-                    Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    Dim ImpersonationSuccess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
                     CloseHandle(TokenHandle)
 
-                    If (LogonSucess = True) Then
+                    If (ImpersonationSuccess = True) Then
 
                         RegKey = Registry.LocalMachine.CreateSubKey("Software\Catalyst")
                         RegKey.SetValue("Catalyst_AppExe_Path", ApplicationExePath)
@@ -233,17 +233,17 @@ Public Class LogIn
                 lblProjects.Visible = True
 
                 Dim index As Integer = 0
-                Dim FolderCompareErrorArray() As String
-                ReDim Preserve FolderCompareErrorArray(-1)
+                Dim AssignedProjects() As String
+                ReDim Preserve AssignedProjects(-1)
                 index = 0
 
-                FolderCompareErrorArray = Split(ProjectsAssignedToUser, "|")
-                If FolderCompareErrorArray.Length > 0 Then
-                    For index = 0 To UBound(FolderCompareErrorArray)
-                        cmbProjects.Items.Add(FolderCompareErrorArray(index))
+                AssignedProjects = Split(ProjectsAssignedToUser, "|")
+                If AssignedProjects.Length > 0 Then
+                    For index = 0 To UBound(AssignedProjects)
+                        cmbProjects.Items.Add(AssignedProjects(index))
                         cmbProjects.SelectedIndex = 0
                     Next
-                    ReDim Preserve FolderCompareErrorArray(-1)
+                    ReDim Preserve AssignedProjects(-1)
                 End If
                 btnLogin.Location = New Point(331, 299)
                 lnkChangePassword.Location = New Point(51, 324)
@@ -288,9 +288,9 @@ Public Class LogIn
                 Dim logonSuccessfull As Boolean = LogonUser(CrestUserName, CrestDomain, CrestPassword, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, TokenHandle)
 
                 If logonSuccessfull = True Then
-                    Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    Dim ImpersonationSuccess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
                     CloseHandle(TokenHandle)
-                    If LogonSucess = True Then
+                    If ImpersonationSuccess = True Then
 
                         Try
 
@@ -600,9 +600,9 @@ Public Class LogIn
                 Dim logonSuccessfull As Boolean = LogonUser(CrestUserName, CrestDomain, CrestPassword, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, TokenHandle)
 
                 If logonSuccessfull = True Then
-                    Dim LogonSucess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
+                    Dim ImpersonationSuccess As Boolean = ImpersonateLoggedOnUser(TokenHandle)
                     CloseHandle(TokenHandle)
-                    If LogonSucess = True Then
+                    If ImpersonationSuccess = True Then
 
                         Try
                             ''Add-In load unload issue
@@ -713,13 +713,13 @@ Public Class LogIn
 
         Dim LogFilePath As String = Nothing
 
-        Dim UploadCmdString As String = Nothing
-        UploadCmdString = Nothing
+        Dim DownloadCmdString As String = Nothing
+        DownloadCmdString = Nothing
 
         Dim batchFolder As String = Nothing
-        Dim ErrorFilePath1 As String = Nothing
+        Dim LogFolderPath As String = Nothing
         batchFolder = AllContants.PhpFolderPath
-        ErrorFilePath1 = AllContants.GetShortPath(AllContants.ApplicationExePath)
+        LogFolderPath = AllContants.GetShortPath(AllContants.ApplicationExePath)
         strTemp = AllContants.GetShortPath(TargetPath)
         TargetPath = Nothing
         TargetPath = strTemp
@@ -730,10 +730,10 @@ Public Class LogIn
         strTemp = AllContants.ServerFolder & IIf(AllContants.ServerFolder.EndsWith("/"), "", "/") & ProjectName
         strTemp = "./" & strTemp
 
-        UploadCmdString = batchFolder & IIf(batchFolder.EndsWith("\"), "", "\") & "Download.bat" & " " & AllContants.PhpFolderPath & " " & ErrorFilePath1 & " " & strTemp & " " & TargetPath
-        Microsoft.VisualBasic.Shell(UploadCmdString, AppWinStyle.NormalFocus, True)
+        DownloadCmdString = batchFolder & IIf(batchFolder.EndsWith("\"), "", "\") & "Download.bat" & " " & AllContants.PhpFolderPath & " " & LogFolderPath & " " & strTemp & " " & TargetPath
+        Microsoft.VisualBasic.Shell(DownloadCmdString, AppWinStyle.NormalFocus, True)
 
-        LogFilePath = ErrorFilePath1 & IIf(ErrorFilePath1.EndsWith("\"), "", "\") & "peditlogTemp.txt"
+        LogFilePath = LogFolderPath & IIf(LogFolderPath.EndsWith("\"), "", "\") & "peditlogTemp.txt"
 
         If Not File.Exists(LogFilePath) Then
             Return False
@@ -962,7 +962,7 @@ Public Class LogIn
         Dim connStr As String = ""
 
 
-        Dim tableDirectory As New DataTable()
+        Dim tableUserInfo As New DataTable()
         Dim Adapter As New MySqlDataAdapter()
 
         connStr = ConfigurationSettings.AppSettings("dbcatalystconnectionstring")
@@ -984,17 +984,17 @@ Public Class LogIn
 
             Adapter.SelectCommand = cmd1
 
-            Adapter.Fill(tableDirectory)
-            If tableDirectory.Rows.Count > 0 Then
+            Adapter.Fill(tableUserInfo)
+            If tableUserInfo.Rows.Count > 0 Then
 
-                For Each directoryRow As Object In tableDirectory.Rows
+                For Each userInfoRow As Object In tableUserInfo.Rows
 
-                    ProjectsAssigned = directoryRow("Projects")
+                    ProjectsAssigned = userInfoRow("Projects")
 
-                    ProjectsAssignedToUser = directoryRow("Projects")
-                    CatalystUserRights = directoryRow("User_Type")
-                    CatalystSetupType = directoryRow("Setup_Type")
-                    CatalystUserType = directoryRow("PE_User")
+                    ProjectsAssignedToUser = userInfoRow("Projects")
+                    CatalystUserRights = userInfoRow("User_Type")
+                    CatalystSetupType = userInfoRow("Setup_Type")
+                    CatalystUserType = userInfoRow("PE_User")
 
                 Next
                 ValidateUserInfoFromServer = True
